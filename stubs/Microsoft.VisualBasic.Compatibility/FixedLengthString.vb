@@ -1,0 +1,24 @@
+' Stand-in for the VB6 compatibility library (Microsoft.VisualBasic.Compatibility), which is not to be
+' had here: only the FixedLengthString members that Tools calls.
+Namespace VB6
+    Public Class FixedLengthString
+        Private ReadOnly m_Length As Integer
+        Private m_Value As String
+
+        Public Sub New(ByVal length As Integer)
+            m_Length = length
+            Value = ""
+        End Sub
+
+        ' The string is held at exactly the given length: shorter values are padded with spaces,
+        ' longer ones cut.
+        Public Property Value() As String
+            Get
+                Return m_Value
+            End Get
+            Set(ByVal newValue As String)
+                m_Value = Left(newValue & Space(m_Length), m_Length)
+            End Set
+        End Property
+    End Class
+End Namespace
