@@ -386,7 +386,7 @@ Module WinAMP_Control
 
         If Len(Hex(tmp_result)) > 3 Then 'This should add a decimal point to versions above 2
             'ie version 2.10 would be 0x0210 so we need to manipulate the string to put a . in it
-            WinAMP_GetVersion = Left(Hex(tmp_result), 1) & "." & Mid(Hex(tmp_result), 2, 1) & Right(Hex(tmp_result), Len(Hex(tmp_result)) - 3)
+            WinAMP_GetVersion = Left(Hex(tmp_result), 1) & "." & Mid(Hex(tmp_result), 3, 1) & Right(Hex(tmp_result), Len(Hex(tmp_result)) - 3)
         Else
             WinAMP_GetVersion = "UNKNOWN" 'at a guess we will return unknown if it's an earlier version
         End If

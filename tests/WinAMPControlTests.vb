@@ -107,4 +107,10 @@ Public Class WinAMPControlTests
         Assert.Equal("STOPPED", WinAMP_GetStatus())
         Assert.Equal(-1, WinAMP_GetTrackLength())
     End Sub
+
+    <Fact>
+    Public Sub Version_ReadsMainAndMinorFromTheirBytes()
+        StartWinAMP()
+        Assert.Equal("5.66", WinAMP_GetVersion())
+    End Sub
 End Class
