@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Threading
-Imports Xunit
-
 ''' <summary>
 ''' Tests run on the desktop of the user32 and winamp stand-ins, whose folder stubs/desktop.sh names in
 ''' USER32_DESKTOP. Each test starts from an empty desktop, with no WinAMP handle.

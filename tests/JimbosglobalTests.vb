@@ -1,5 +1,3 @@
-Imports Xunit
-
 ' The modules hold shared state (the WinAMP handle, the text box list), so tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

@@ -1,12 +1,10 @@
-Imports Xunit
-
 Public Class ModApiTests
     Inherits DesktopTest
 
     <Fact>
     Public Sub ParseWindowControls_TakesTheTextBoxesOfThatWindowOnly()
         Const Edit As String = "WindowsForms10.EDIT.app.0.218f99c"
-        IO.File.WriteAllLines(IO.Path.Combine(Folder, "windows"), {
+        File.WriteAllLines(Path.Combine(Folder, "windows"), {
             "100" & vbTab & "0" & vbTab & "WindowsForms10.Window.8.app.0.218f99c" & vbTab & "Login",
             "101" & vbTab & "100" & vbTab & Edit & vbTab & "jimbo",
             "102" & vbTab & "100" & vbTab & "WindowsForms10.BUTTON.app.0.218f99c" & vbTab & "OK",

@@ -1,5 +1,3 @@
-Imports Xunit
-
 Public Class WinAMPControlTests
     Inherits DesktopTest
 
@@ -21,7 +19,7 @@ Public Class WinAMPControlTests
     <Fact>
     Public Sub OpenFile_AddsTheFileToThePlaylist()
         Dim tracks() As String = StartWinAMP(5, 5)
-        Assert.Equal(tracks, IO.File.ReadAllLines(IO.Path.Combine(Folder, "winamp")).Skip(1))
+        Assert.Equal(tracks, File.ReadAllLines(Path.Combine(Folder, "winamp")).Skip(1))
     End Sub
 
     <Fact>
