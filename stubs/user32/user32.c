@@ -161,14 +161,14 @@ int GetWindowTextA(int hwnd, char *buffer, int size)
     return n < 0 ? 0 : (int)n;
 }
 
-int64_t GetClassNameA(void *hwnd, char *buffer, int64_t size)
+int GetClassNameA(void *hwnd, char *buffer, int size)
 {
     long n = window_string((long)(intptr_t)hwnd, 1, buffer, (long)size);
-    return n < 0 ? 0 : n;
+    return n < 0 ? 0 : (int)n;
 }
 
 /* Only WM_GETTEXT is answered; nonzero means the window was there. lpdwResult is not written. */
-int64_t SendMessageTimeoutA(void *hwnd, int64_t msg, int64_t wParam, char *lParam, int64_t flags, int64_t timeout, int64_t lpdwResult)
+intptr_t SendMessageTimeoutA(void *hwnd, unsigned msg, uintptr_t wParam, char *lParam, unsigned flags, unsigned timeout, uintptr_t *lpdwResult)
 {
     if (msg != WM_GETTEXT) return 0;
     return window_string((long)(intptr_t)hwnd, 0, lParam, (long)wParam) >= 0;
