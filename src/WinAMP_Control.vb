@@ -385,7 +385,7 @@ Module WinAMP_Control
         'the second byte is the minor version number
 
         If Len(Hex(tmp_result)) > 3 Then 'This should add a decimal point to versions above 2
-            'ie version 2.10 would be 0x0210 so we need to manipulate the string to put a . in it
+            'ie version 2.10 would be 0x2010 so we need to manipulate the string to put a . in it
             WinAMP_GetVersion = Left(Hex(tmp_result), 1) & "." & Mid(Hex(tmp_result), 3, 1) & Right(Hex(tmp_result), Len(Hex(tmp_result)) - 3)
         Else
             WinAMP_GetVersion = "UNKNOWN" 'at a guess we will return unknown if it's an earlier version
