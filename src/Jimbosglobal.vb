@@ -15,29 +15,29 @@ Module Jimbosglobal
     ''' and 45 gives "0:45".
     ''' </summary>
     Public Function HHMMSS(ByRef seconds As Integer) As String
-        Dim local_hours_Renamed As Integer
-        Dim local_minutes_Renamed As Integer
-        Dim local_seconds_Renamed As Integer
+        Dim local_hours As Integer
+        Dim local_minutes As Integer
+        Dim local_seconds As Integer
 
-        Dim local_string_minutes_Renamed As String
-        Dim local_string_seconds_Renamed As String
+        Dim local_string_minutes As String
+        Dim local_string_seconds As String
 
-        local_hours_Renamed = seconds \ 3600
-        local_minutes_Renamed = seconds \ 60 - local_hours_Renamed * 60
+        local_hours = seconds \ 3600
+        local_minutes = seconds \ 60 - local_hours * 60
         ' Seconds are what remains after whole hours and minutes; 3725 gives 1 hour, 2 minutes and
         ' 5 seconds, shown as "1:02:05".
-        local_seconds_Renamed = seconds - (local_hours_Renamed * 60 + local_minutes_Renamed) * 60
+        local_seconds = seconds - (local_hours * 60 + local_minutes) * 60
 
-        local_string_minutes_Renamed = Right("00" & CStr(local_minutes_Renamed), 2)
-        local_string_seconds_Renamed = Right("00" & CStr(local_seconds_Renamed), 2)
+        local_string_minutes = Right("00" & CStr(local_minutes), 2)
+        local_string_seconds = Right("00" & CStr(local_seconds), 2)
 
-        If local_hours_Renamed > 0 Then
-            HHMMSS = CStr(local_hours_Renamed) & ":" & local_string_minutes_Renamed & ":" & local_string_seconds_Renamed
+        If local_hours > 0 Then
+            HHMMSS = CStr(local_hours) & ":" & local_string_minutes & ":" & local_string_seconds
         Else
-            If local_minutes_Renamed > 0 Then
-                HHMMSS = CStr(local_minutes_Renamed) & ":" & local_string_seconds_Renamed
+            If local_minutes > 0 Then
+                HHMMSS = CStr(local_minutes) & ":" & local_string_seconds
             Else
-                HHMMSS = "0:" & local_string_seconds_Renamed
+                HHMMSS = "0:" & local_string_seconds
             End If
 
         End If
