@@ -25,15 +25,15 @@ Module modApi
         End If
     End Sub
 
-    Private Function EnumChildWindowsProc(ByVal hWndParent As IntPtr, ByVal lParam As IntPtr) As Boolean
+    Private Function EnumChildWindowsProc(ByVal hWnd As IntPtr, ByVal lParam As IntPtr) As Boolean
         Dim strClassName As String
-        Dim success As Long
+        Dim classNameLength As Long
         strClassName = Space(256)
-        success = GetClassName(hWndParent, strClassName, Len(strClassName))
+        classNameLength = GetClassName(hWnd, strClassName, Len(strClassName))
         ' GetClassName returns the number of characters copied, so trimming to that count drops
         ' the space padding before the exact class-name match.
-        If Left(strClassName, success) = "WindowsForms10.EDIT.app.0.218f99c" Then
-            TextBoxStrings.Add(GetText(hWndParent))
+        If Left(strClassName, classNameLength) = "WindowsForms10.EDIT.app.0.218f99c" Then
+            TextBoxStrings.Add(GetText(hWnd))
         End If
         ' Returning True continues the enumeration through every child window.
         Return True
