@@ -155,16 +155,13 @@ Module WinAMP_Control
         ' Function   : WinAMP_FindWindow
         ' Description: Searches for the Winamp window using the Windows API function "FindWindow"
         ' Options    : None
-        ' Run this first to get a handle to the winamp main screen (inputting the window name and searching windows)
+        ' Run this first to get a handle to the winamp main screen (inputting the window class name and searching windows)
 
-        Dim tmp_WindowName, tmp_ClassName As String
-        tmp_WindowName = "Winamp v1.x" 'this changes depending on version
-        tmp_ClassName = Nothing
-        hWndWinAMP = FindWindow(tmp_WindowName, tmp_ClassName) ' call winamp windows api
+        hWndWinAMP = FindWindow("Winamp v1.x", Nothing) ' call winamp windows api; the class name changes depending on version
         ' The found handle stays in hWndWinAMP, which every other routine checks before sending.
         If hWndWinAMP <> 0 Then 'if hWnd is not equal to 0 then we have found a window
             WinAMP_FindWindow = True 'Returns true if found, false if not
-        Else 'No window hExists
+        Else 'No window exists
             WinAMP_FindWindow = False 'Returns true if found, false if not
         End If
     End Function
