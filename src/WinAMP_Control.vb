@@ -267,14 +267,11 @@ Module WinAMP_Control
         '  IF NOT STARTED OR NOT FOUND THEN RETURNS 0
         ' Options    : None
 
-        Dim tmp_result As Integer 'temporary variable to store the value returned by winamp
-
         If hWndWinAMP = 0 Then 'started up or found winamp? No
             Exit Function 'stop checking
         End If
 
-        tmp_result = SendMessage(hWndWinAMP, WM_USER, 10, WA_GETEQDATA) 'get winamp current pre amp value
-        WinAMP_GetPreAmpValue = tmp_result
+        WinAMP_GetPreAmpValue = SendMessage(hWndWinAMP, WM_USER, 10, WA_GETEQDATA) 'get winamp current pre amp value
     End Function
 
 #End Region
@@ -344,20 +341,13 @@ Module WinAMP_Control
         '              IF NOT STARTED OR NOT FOUND THEN RETURNS 0
         ' Options    : None
 
-        Dim tmp_result As Integer 'temporary variable to store the value returned by winamp
-
         If hWndWinAMP = 0 Then 'started up or found winamp? No
             Exit Function 'stop checking
         End If
 
         ' Position and length use the same request id; wParam 1 asks for the length in seconds,
         ' while 0 asks for the position in milliseconds.
-        tmp_result = SendMessage(hWndWinAMP, WM_USER, 1, WA_GETTRACKPOSITION) 'get winamp track length
-        If tmp_result <> -1 Then
-            WinAMP_GetTrackLength = tmp_result
-        Else
-            WinAMP_GetTrackLength = -1
-        End If
+        WinAMP_GetTrackLength = SendMessage(hWndWinAMP, WM_USER, 1, WA_GETTRACKPOSITION) 'get winamp track length
     End Function
 
 #End Region
@@ -459,11 +449,10 @@ Module WinAMP_Control
         ' GetWindowText copies at most 255 characters plus the terminating null into this
         ' 256-character buffer, so longer titles arrive truncated.
         Dim strWindowsHeading As New VB6.FixedLengthString(256)
-        Dim lngLength As Integer
         If hWndWinAMP = 0 Then Exit Function
         ' The Else branch is reached only for a negative handle value.
         If hWndWinAMP > 0 Then
-            lngLength = GetWindowText(hWndWinAMP, strWindowsHeading.Value, Len(strWindowsHeading.Value))
+            GetWindowText(hWndWinAMP, strWindowsHeading.Value, Len(strWindowsHeading.Value))
             ' The title is kept up to the first null, minus the nine characters before it; a
             ' 30-character title yields its first 21 characters.
             getWinampSong = Left(strWindowsHeading.Value, InStr(1, strWindowsHeading.Value, vbNullChar, 1) - 10)
